@@ -1,0 +1,1 @@
+<%@ WebHandler Language="VB" Class="sandbox_tests_handler_welbevio_autoprov" %>
