@@ -188,7 +188,7 @@ Partial Class sandbox_tests_partner_welbevio_provioning
 
         sb_js.Append(jsEOL & "function sendToSDK() {")
         sb_js.Append(jsEOL & "    if (typeof qt != 'undefined') {")
-        sb_js.Append(jsEOL & "        addLog('Sending data to SDK thru \""jsSetLicInfo()\""...');")
+        sb_js.Append(jsEOL & "        addLog('Sending data to SDK thru \""jsProvisioningDataImport()\""...');")
         sb_js.AppendFormat(jsEOL & "  qtChannel.jsProvisioningDataImport( unescape($('#{0}').val()) )", Me.hid_xml.ClientID)
         sb_js.Append(jsEOL & "    } else {")
         sb_js.Append(jsEOL & "        addLog('Cannot send data to SDK thru \""jsProvisioningDataImport()\""... \""qtChannel\"" is not defined ');")
