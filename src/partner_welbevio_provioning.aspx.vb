@@ -62,7 +62,7 @@ Partial Class sandbox_tests_partner_welbevio_provioning
         End Using
 
         'QueryString.qsParams
-        For Each p As System.Reflection.PropertyInfo In GetType(QueryString.qsParams).GetProperties.ToList
+        For Each p As System.Reflection.PropertyInfo In GetType(QueryString.qsParams).GetProperties
             Using div_row As New System.Web.UI.HtmlControls.HtmlGenericControl("div")
                 ' Reads every public property of the parsed parameters by reflection, so new
                 ' properties appear here without changes. Values are HTML-encoded because they
@@ -73,7 +73,7 @@ Partial Class sandbox_tests_partner_welbevio_provioning
         Next
         'profile name
         Using div_row As New System.Web.UI.HtmlControls.HtmlGenericControl("div")
-            div_row.InnerHtml = String.Format("<div>{0}</div><div>{1}</div>", "Profile desc", System.Web.HttpUtility.HtmlEncode(Convert.ToString(pQS.ProfileName)))
+            div_row.InnerHtml = String.Format("<div>{0}</div><div>{1}</div>", "Profile desc", System.Web.HttpUtility.HtmlEncode(pQS.ProfileName))
             div_logs.Controls.AddAt(0, div_row)
         End Using
     End Sub
